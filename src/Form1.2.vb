@@ -412,6 +412,7 @@ Partial Public Class Form1
         ' Folders are deleted only after native images and registrations are removed, because
         ' those steps use files from the install folder.
         DeleteACTFolders()
+        If cbDemo.Checked Then DeleteDemo()
         CleanACTRegistry()
         DeletePersonalData()
         DeleteWebHelp()

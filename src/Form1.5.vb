@@ -119,6 +119,107 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
+    ''' The Local Machine Software pass: the Office add-ins, the product's keys and its Add/Remove
+    ''' Programs entries.
+    ''' </summary>
+    Public Sub CleanACTLM_Software()
+        Dim rk As RegistryKey
+        Dim sRoot As String
+
+        CleanAddIns("LocalMachine")
+        CleanAddIns("Users")
+        CleanACT_Key()
+
+        ' The 32-bit view, as in CleanACT_Key.
+        If sArchitecture = "64-bit" Then
+            sRoot = "Software\Wow6432Node\Microsoft\Windows\CurrentVersion\Uninstall\"
+        Else
+            sRoot = "Software\Microsoft\Windows\CurrentVersion\Uninstall\"
+        End If
+        For Each sOneGUID In aGUIDs
+            Try
+                rk = Registry.LocalMachine.OpenSubKey(sRoot & "{" & sOneGUID & "}", True)
+                If Not rk Is Nothing Then
+                    rk.Close()
+                    Registry.LocalMachine.DeleteSubKeyTree(sRoot & "{" & sOneGUID & "}")
+                    swLog.WriteLine("Deleting Local Machine Registry Key " & sRoot & "{" & sOneGUID & "}")
+                End If
+            Catch ex As Exception
+                swLog.WriteLine("Cannot Access Local Machine Hive for " & sRoot & "{" & sOneGUID & "}" & vbCrLf & ex.Message)
+            End Try
+        Next
+        swLog.WriteLine("")
+        swLog.Flush()
+    End Sub
+
+    ''' <summary>
+    ''' Removes the shared DLL counts of the install folder's files and of the System32 DLLs that
+    ''' DeleteACTFolders deletes.
+    ''' </summary>
+    Public Sub CleanACTLM_SharedDLLs()
+        Dim rk As RegistryKey
+        Dim sInstSubKey As String = "SOFTWARE\Microsoft\Windows\CurrentVersion\SharedDLLs"
+        Dim sInstVal As String
+        Dim sActStr As String
+        Dim sACTStrings() As String = {sInstallPath, "Act7AB32.dll", "Act7Ext.dll", "Act9AB32.dll", "Act9Ext.dll"}
+
+        Try
+            rk = Registry.LocalMachine.OpenSubKey(sInstSubKey, True)
+            If Not rk Is Nothing Then
+                For Each sInstVal In rk.GetValueNames
+                    For Each sActStr In sACTStrings
+                        If sActStr <> "" AndAlso UCase(sInstVal).IndexOf(UCase(sActStr)) >= 0 Then
+                            rk.DeleteValue(sInstVal, False)
+                            swLog.WriteLine("Deleting Local Machine Registry Value " & sInstSubKey & "\" & sInstVal)
+                            Exit For
+                        End If
+                    Next
+                Next
+                rk.Close()
+            End If
+        Catch ex As Exception
+            swLog.WriteLine("Cannot Access Local Machine Hive for " & sInstSubKey & vbCrLf & ex.Message)
+        End Try
+        swLog.WriteLine("")
+        swLog.Flush()
+    End Sub
+
+    ''' <summary>
+    ''' Removes the upgrade-code keys that name the packed product code, in the machine hive and in
+    ''' Classes Root.
+    ''' </summary>
+    Public Sub CleanUpgradeCodes(ByVal sProductCode As String)
+        Dim rk As RegistryKey
+        Dim sSubKey As String
+        Dim aRoots() As RegistryKey = {Registry.LocalMachine, Registry.ClassesRoot}
+        Dim aInstSubKeys() As String = {"SOFTWARE\Microsoft\Windows\CurrentVersion\Installer\UpgradeCodes", "Installer\UpgradeCodes"}
+
+        For i As Integer = 0 To aRoots.Length - 1
+            Try
+                rk = aRoots(i).OpenSubKey(aInstSubKeys(i), True)
+                If Not rk Is Nothing Then
+                    For Each sSubKey In rk.GetSubKeyNames
+                        rk = aRoots(i).OpenSubKey(aInstSubKeys(i) & "\" & sSubKey)
+                        If Not rk Is Nothing AndAlso Not rk.GetValue(sProductCode) Is Nothing Then
+                            rk.Close()
+                            Try
+                                aRoots(i).DeleteSubKeyTree(aInstSubKeys(i) & "\" & sSubKey)
+                                swLog.WriteLine("Deleting " & aRoots(i).ToString & " Registry key " & aInstSubKeys(i) & "\" & sSubKey)
+                            Catch ex As Exception
+                                swLog.WriteLine("Error deleting Registry for  " & aInstSubKeys(i) & "\" & sSubKey & " " & ex.Message)
+                            End Try
+                        End If
+                    Next
+                End If
+            Catch ex As Exception
+                swLog.WriteLine("Cannot Access " & aRoots(i).ToString & " Hive for " & aInstSubKeys(i) & vbCrLf & ex.Message)
+            End Try
+        Next
+        swLog.WriteLine("")
+        swLog.Flush()
+    End Sub
+
+    ''' <summary>
     ''' Removes the listed service keys and their event-log entries from every matching ControlSet
     ''' under SYSTEM.
     ''' </summary>
@@ -145,10 +246,9 @@ Partial Public Class Form1
             aSubKeys = rk.GetSubKeyNames
             '' Check if your subKey holds any value in its ControlSet Name. If it does, get a path to it
             For Each sSubKey In aSubKeys
-                ' Only names where "ControlSet" appears after the first character pass this test.
-                ' "CurrentControlSet" gives 7 and is cleaned, while "ControlSet001" gives 0 and is
-                ' skipped.
-                If UCase(sSubKey).IndexOf(UCase("ControlSet")) > 0 Then
+                ' Every name that holds "ControlSet" passes this test, so "CurrentControlSet" and
+                ' "ControlSet001" are both cleaned.
+                If UCase(sSubKey).IndexOf(UCase("ControlSet")) >= 0 Then
                     '' Build the path of the key.
                     sParent = "SYSTEM\" & sSubKey & "\Services\"
                     ' The first pass removes the event-log source entries, and the second pass
@@ -288,9 +388,9 @@ Partial Public Class Form1
                                 ' value.
                                 sValue = rk.GetValue(sInstVal)
                                 For Each sActStr In sACTStrings
-                                    ' The match ignores case and must begin after the first
-                                    ' character of the value data.
-                                    If UCase(sValue).IndexOf(UCase(sActStr)) > 0 Then
+                                    ' The match ignores case and may begin anywhere in the value
+                                    ' data.
+                                    If UCase(sValue).IndexOf(UCase(sActStr)) >= 0 Then
                                         Try
                                             Registry.LocalMachine.DeleteSubKeyTree(sInstSubKey & "\" & sSubKey)
                                             swLog.WriteLine("Deleting Local Machine Registry Key " & sInstSubKey & "\" & sSubKey)

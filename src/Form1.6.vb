@@ -163,6 +163,45 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
+    ''' The Classes Root pass: the product's assembly registrations and its Installer\Products keys.
+    ''' </summary>
+    Public Sub CleanACTClasses()
+        Dim oReg As RegistryKey
+        Dim sReg As String
+        Dim sValue As String
+        Dim sName As String
+
+        CleanACT_Assemblies("Installer\Assemblies")
+
+        'eg. HKEY_CLASSES_ROOT\Installer\Products\1D679BFDE706D804FB585BFCC19990B0
+        sReg = "Installer\Products"
+        Try
+            oReg = Registry.ClassesRoot.OpenSubKey(sReg, True)
+            If Not (oReg Is Nothing) Then
+                For Each sValue In oReg.GetSubKeyNames
+                    Try
+                        oReg = Registry.ClassesRoot.OpenSubKey(sReg & "\" & sValue, True)
+                        sName = UCase(CStr(oReg.GetValue("ProductName", "")))
+                        oReg.Close()
+                        ' The same names as the Products pass of CleanACTLM_Installer.
+                        If sName.StartsWith("ACT!") Or sName.StartsWith("SAGE ACT!") Then
+                            Registry.ClassesRoot.DeleteSubKeyTree(sReg & "\" & sValue)
+                            swLog.WriteLine("Deleting Classes Root Registry key " & sReg & "\" & sValue)
+                        End If
+                    Catch ex As Exception
+                        swLog.WriteLine("Error deleting Registry Key " & sReg & "\" & sValue & " " & ex.Message)
+                    End Try
+                Next
+            End If
+        Catch ex As Exception
+            swLog.WriteLine("Cannot Access Classes Root Hive for " & sReg & vbNewLine & ex.Message)
+        End Try
+        swLog.WriteLine("")
+        swLog.Flush()
+
+    End Sub
+
+    ''' <summary>
     ''' Cleans the current user's add-ins, file-type entries, Start-menu order entries and the
     ''' product's own keys. aNames must be assigned before this runs.
     ''' </summary>
@@ -222,7 +261,7 @@ Partial Public Class Form1
                         If (Not (bDelACT6)) And (sName.CompareTo("ACT!") = 0) Then
                             Continue For
                         End If
-                        If UCase(sValue).IndexOf(UCase(sName)) > 0 Then
+                        If UCase(sValue).IndexOf(UCase(sName)) >= 0 Then
                             oReg = Registry.CurrentUser.OpenSubKey(sReg & "\" & sValue, True)
                             If Not (oReg Is Nothing) Then
                                 Try

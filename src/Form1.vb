@@ -99,6 +99,7 @@ Partial Public Class Form1
         CheckForSAC()
         CheckForLanguage()
         ValidateProduct()
+        CheckProductGUID()
         GetVersionNumber()
         CheckForOpenACT()
         CheckForOpenMicrosoft()
