@@ -449,7 +449,7 @@ Partial Public Class Form1
                         ' Stripping the GAC path and trimming leaves the bare folder name, e.g.
                         ' "C:\Windows\Assembly\GAC_MSIL\policy.8.0.Act" becomes "policy.8.0.Act";
                         ' the UCase calls make the prefix test case-insensitive.
-                        sTemp = sOneDirectory.Replace((sFilesWithPath + "\"), " ")
+                        sTemp = sOneDirectory.Replace((sFilesWithPath + Path.DirectorySeparatorChar), " ")
 
                         sTemp = sTemp.Trim
 

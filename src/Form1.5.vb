@@ -190,7 +190,9 @@ Partial Public Class Form1
     ''' </summary>
     Public Sub CleanUpgradeCodes(ByVal sProductCode As String)
         Dim rk As RegistryKey
+        Dim rkCode As RegistryKey
         Dim sSubKey As String
+        Dim sValue As String
         Dim aRoots() As RegistryKey = {Registry.LocalMachine, Registry.ClassesRoot}
         Dim aInstSubKeys() As String = {"SOFTWARE\Microsoft\Windows\CurrentVersion\Installer\UpgradeCodes", "Installer\UpgradeCodes"}
 
@@ -199,17 +201,22 @@ Partial Public Class Form1
                 rk = aRoots(i).OpenSubKey(aInstSubKeys(i), True)
                 If Not rk Is Nothing Then
                     For Each sSubKey In rk.GetSubKeyNames
-                        rk = aRoots(i).OpenSubKey(aInstSubKeys(i) & "\" & sSubKey)
-                        If Not rk Is Nothing AndAlso Not rk.GetValue(sProductCode) Is Nothing Then
-                            rk.Close()
-                            Try
-                                aRoots(i).DeleteSubKeyTree(aInstSubKeys(i) & "\" & sSubKey)
-                                swLog.WriteLine("Deleting " & aRoots(i).ToString & " Registry key " & aInstSubKeys(i) & "\" & sSubKey)
-                            Catch ex As Exception
-                                swLog.WriteLine("Error deleting Registry for  " & aInstSubKeys(i) & "\" & sSubKey & " " & ex.Message)
-                            End Try
-                        End If
+                        rkCode = aRoots(i).OpenSubKey(aInstSubKeys(i) & "\" & sSubKey)
+                        For Each sValue In rkCode.GetValueNames
+                            ' Value names ignore case, as the registry does.
+                            If UCase(sValue) = UCase(sProductCode) Then
+                                Try
+                                    aRoots(i).DeleteSubKeyTree(aInstSubKeys(i) & "\" & sSubKey)
+                                    swLog.WriteLine("Deleting " & aRoots(i).ToString & " Registry key " & aInstSubKeys(i) & "\" & sSubKey)
+                                Catch ex As Exception
+                                    swLog.WriteLine("Error deleting Registry for  " & aInstSubKeys(i) & "\" & sSubKey & " " & ex.Message)
+                                End Try
+                                Exit For
+                            End If
+                        Next
+                        rkCode.Close()
                     Next
+                    rk.Close()
                 End If
             Catch ex As Exception
                 swLog.WriteLine("Cannot Access " & aRoots(i).ToString & " Hive for " & aInstSubKeys(i) & vbCrLf & ex.Message)

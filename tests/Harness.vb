@@ -77,6 +77,10 @@ Public Module Machine
         Return oForm
     End Function
 
+    Public Function ShellFolder(oRoot As RegistryKey, sName As String) As String
+        Return oRoot.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders").GetValue(sName)
+    End Function
+
     Public Function ReadLog(oForm As Form1) As String
         Using oReader As New StreamReader(New FileStream(oForm.sLogFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
             Return oReader.ReadToEnd()
@@ -85,7 +89,7 @@ Public Module Machine
 
     ''' <summary>Makes a file, with its folder, and returns its path.</summary>
     Public Function MakeFile(sPath As String) As String
-        sPath = sPath.Replace("\", "/")
+        sPath = Path.GetFullPath(sPath.Replace("\", "/"))
         Directory.CreateDirectory(Path.GetDirectoryName(sPath))
         File.WriteAllText(sPath, "")
         Return sPath
