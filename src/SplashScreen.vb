@@ -8,6 +8,13 @@ Public Class SplashScreen
 
     End Sub
 
+    ' Form1 shows the splash and calls Update before any message loop runs. Mono's Windows Forms
+    ' draws a window only when its messages are handled, so Update handles them here as well.
+    Public Shadows Sub Update()
+        MyBase.Update()
+        Application.DoEvents()
+    End Sub
+
     Friend WithEvents lblSplash As System.Windows.Forms.Label
 
     Private Sub InitializeComponent()

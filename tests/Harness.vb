@@ -20,7 +20,8 @@ Public Class DialogAnswerer
 
     Private Sub Answer(sender As Object, e As EventArgs)
         For Each oForm As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-            If TypeOf oForm Is Form1 OrElse Not oForm.Visible Then Continue For
+            ' The splash closes itself; it now handles messages while it waits.
+            If TypeOf oForm Is Form1 OrElse TypeOf oForm Is SplashScreen OrElse Not oForm.Visible Then Continue For
             If Not oNoted.Contains(oForm) Then
                 oNoted.Add(oForm)
                 ' Mono's message box draws its text itself and keeps it in this field.
