@@ -96,7 +96,6 @@ Public Class UninstallRun
                                      ShellFolder(Registry.CurrentUser, "Desktop") & "\Other.lnk",
                                      CommonAppData & "\ACT!\x.xml", CommonAppData & "\ACT\Mobility\x.xml",
                                      LocalAppData & "\ApplicationHistory\ActSage.exe.ini", LocalAppData & "\ApplicationHistory\Other.exe.ini",
-                                     " (x86)\InstallShield Installation Information\{F9919C32-05EB-48AF-BA55-6B75BE45782F}\setup.ini",
                                      Windir & "\Installer\{F9919C32-05EB-48AF-BA55-6B75BE45782F}\x.msi", Windir & "\Installer\" & OtherGUID & "\x.msi",
                                      Windir & "\System32\Act9Ext.dll", Temp & "\ActSystemCheck.exe", Temp & "\ActInst\x.msi",
                                      ShellFolder(Registry.LocalMachine, "Common Documents") & "\ACT\ACT for Windows\Databases\Act9Demo-database files\x",
@@ -152,7 +151,6 @@ Public Class UninstallTests
         For Each sGone As String In {Windir & "\Assembly\GAC\policy.8.0.Act", Windir & "\Assembly\GAC_MSIL\Act.Framework",
                                      ShellFolder(Registry.LocalMachine, "Common Desktop") & "\ACT! 2010.lnk", ShellFolder(Registry.LocalMachine, "Common Programs") & "\ACT!",
                                      oRun.CommonAppData & "\ACT!", oRun.CommonAppData & "\ACT", oRun.LocalAppData & "\ApplicationHistory\ActSage.exe.ini",
-                                     " (x86)\InstallShield Installation Information\{F9919C32-05EB-48AF-BA55-6B75BE45782F}",
                                      Windir & "\Installer\{F9919C32-05EB-48AF-BA55-6B75BE45782F}", Windir & "\System32\Act9Ext.dll",
                                      oRun.Temp & "\ActSystemCheck.exe", oRun.Temp & "\ActInst", InstallPath}
             Assert.False(Exists(sGone), sGone)
