@@ -149,7 +149,7 @@ Partial Public Class Form1
         End If
         ' Runs even when no version was read, so the numeric conversion gets whatever sVersion
         ' holds at this point.
-        sVersionNumeric = Convert.ToDouble(sVersion)
+        sVersionNumeric = Convert.ToDouble(sVersion, CultureInfo.InvariantCulture)
         swLog.WriteLine("")
         swLog.Flush()
     End Sub
@@ -168,7 +168,7 @@ Partial Public Class Form1
             hindKey = Registry.LocalMachine.OpenSubKey(sKeyPath, True)
             If hindKey IsNot Nothing Then
                 sKeyValue = "ProdGUID"
-                sProductGUID = hindKey.GetValue(sKeyValue)
+                sProductGUID = hindKey.GetValue(sKeyValue, String.Empty)
                 hindKey.Close()
             End If
         Catch ex As Exception

@@ -62,11 +62,11 @@ Partial Public Class Form1
                     oProcess.StartInfo.WindowStyle = System.Diagnostics.ProcessWindowStyle.Hidden
                     oProcess.Start()
                     oProcess.WaitForExit()
-                Catch ex As Exception
                     swLog.WriteLine("Unregistered file " + sACTEmail)
+                Catch ex As Exception
+                    swLog.WriteLine("Issue unregistering " + sACTEmail + " " + ex.Message)
                 End Try
 
-                swLog.WriteLine("Unregistered file " + sACTEmail)
                 oProcess.Close()
             End If
         End If
@@ -177,8 +177,8 @@ Partial Public Class Form1
 
         Dim sInstallPathInstallFolder As String
         If (sInstallPath.Contains("Act for Windows".ToUpper)) Then
-            lastSeparator = sInstallPath.LastIndexOf("\\")
-            sInstallPathInstallFolder = sInstallPath.Substring(0, lastSeparator - 1)
+            lastSeparator = sInstallPath.LastIndexOf("\")
+            sInstallPathInstallFolder = sInstallPath.Substring(0, lastSeparator)
         Else
             sInstallPathInstallFolder = sInstallPath
         End If
@@ -556,6 +556,7 @@ Partial Public Class Form1
         sValue = "Common Desktop"
 
         Dim sCommonDesktop As String = CStr(oReg.GetValue(sValue))
+        oReg.Close()
 
         sKey = "Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders"
 
@@ -564,6 +565,7 @@ Partial Public Class Form1
         sValue = "Common Programs"
 
         Dim sCommonPrograms As String = CStr(oReg.GetValue(sValue))
+        oReg.Close()
 
         sKey = "Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders"
 
@@ -572,6 +574,7 @@ Partial Public Class Form1
         sValue = "Common Startup"
 
         Dim sCommonStartup As String = CStr(oReg.GetValue(sValue))
+        oReg.Close()
 
         sKey = "Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders"
 
@@ -580,6 +583,7 @@ Partial Public Class Form1
         sValue = "Desktop"
 
         Dim sUserDesktop As String = CStr(oReg.GetValue(sValue))
+        oReg.Close()
 
 
         sKey = "Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders"
@@ -589,6 +593,7 @@ Partial Public Class Form1
         sValue = "Programs"
 
         Dim sUserPrograms As String = CStr(oReg.GetValue(sValue))
+        oReg.Close()
 
         sKey = "Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders"
 
@@ -597,6 +602,7 @@ Partial Public Class Form1
         sValue = "Startup"
 
         Dim sUserStartup As String = CStr(oReg.GetValue(sValue))
+        oReg.Close()
 
         sKey = "Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders"
 

@@ -27,6 +27,7 @@ Partial Public Class Form1
 		'get the shared folder location for all ACT users
 		rkSubkey = rkParent.OpenSubKey(sKey)
 		sFolders = CStr(rkSubkey.GetValue(sValue))
+		rkSubkey.Close()
 
 		Dim sExt As String
 		Dim sFile As String
@@ -121,7 +122,8 @@ Partial Public Class Form1
 					' This backup must run before the folder is deleted below, because the source
 					' lies inside it. If the move fails, only the error is logged and the delete
 					' still goes ahead.
-					Directory.Move(sFolderPreferences, sFolderPersonal)
+					' Unlike Directory.Move, this makes missing parent folders and merges into an old backup.
+					My.Computer.FileSystem.MoveDirectory(sFolderPreferences, sFolderPersonal, True)
 					swLog.WriteLine("")
 					swLog.WriteLine("Backing up " & sFolderPreferences & " to " & sFolderPersonal)
 					swLog.WriteLine("")
@@ -159,12 +161,14 @@ Partial Public Class Form1
 			If (Not rkSubkey Is Nothing) Then
 				Dim sACT As String
 				oSubs = rkSubkey.GetSubKeyNames()
+				rkSubkey.Close()
 				For Each sACT In oSubs
 					' The uninstaller's own subkey is skipped so that its settings survive. Every
 					' other subkey is removed with its whole tree.
 					If sACT.CompareTo("ACT!Uninstaller") <> 0 Then
 						rkSubkey = rkCurrentUser.OpenSubKey("Software\Act\" & sACT, True)
 						If (Not rkSubkey Is Nothing) Then
+							rkSubkey.Close()
 							Try
 								'delete the subkey
 								rkCurrentUser.DeleteSubKeyTree("Software\Act\" & sACT)

@@ -38,6 +38,7 @@ Partial Public Class Form1
             ' outer handler logs it and moves on to the next key.
             rk = sClass.OpenSubKey(sRoot, True)
             If Not rk Is Nothing Then
+                rk.Close()
                 Try
                     ' The key is deleted through the hive root, so all of its subkeys go with it.
                     sClass.DeleteSubKeyTree(sRoot)
@@ -55,6 +56,7 @@ Partial Public Class Form1
         Try
             rk = sClass.OpenSubKey(sRoot, True)
             If Not rk Is Nothing Then
+                rk.Close()
                 Try
                     sClass.DeleteSubKeyTree(sRoot)
                     swLog.WriteLine("Deleting " & sClass.ToString & " Registry key " & sRoot)
@@ -72,6 +74,7 @@ Partial Public Class Form1
         Try
             rk = sClass.OpenSubKey(sRoot, True)
             If Not rk Is Nothing Then
+                rk.Close()
                 Try
                     sClass.DeleteSubKeyTree(sRoot)
                     swLog.WriteLine("Deleting " & sClass.ToString & " Registry key " & sRoot)
@@ -88,6 +91,7 @@ Partial Public Class Form1
         Try
             rk = sClass.OpenSubKey(sRoot, True)
             If Not rk Is Nothing Then
+                rk.Close()
                 Try
                     sClass.DeleteSubKeyTree(sRoot)
                     swLog.WriteLine("Deleting " & sClass.ToString & " Registry key " & sRoot)
@@ -251,6 +255,7 @@ Partial Public Class Form1
             rk = Registry.LocalMachine.OpenSubKey("SYSTEM", True)
             '' This wildcard will handle the ControlSet numbers.
             aSubKeys = rk.GetSubKeyNames
+            rk.Close()
             '' Check if your subKey holds any value in its ControlSet Name. If it does, get a path to it
             For Each sSubKey In aSubKeys
                 ' Every name that holds "ControlSet" passes this test, so "CurrentControlSet" and
@@ -268,6 +273,7 @@ Partial Public Class Form1
                             '' Check if link exists
                             If Not rk Is Nothing Then
                                 '' Delete ACT! link
+                                rk.Close()
                                 Try
                                     Registry.LocalMachine.DeleteSubKeyTree(sParent & sBranch & sService)
                                     swLog.WriteLine("Deleting Local Machine Registry Key " & sParent & sBranch & sService)
@@ -293,6 +299,7 @@ Partial Public Class Form1
                         '' Check if link exists
                         If Not rk Is Nothing Then
                             '' Delete ACT! link
+                            rk.Close()
                             Try
                                 Registry.LocalMachine.DeleteSubKeyTree(sParent & sService)
                                 swLog.WriteLine("Deleting Local Machine Registry Key " & sParent & sService)
@@ -351,6 +358,7 @@ Partial Public Class Form1
                         End If
                     Next
                 Next
+                rk.Close()
             End If
         Catch ex As Exception
             swLog.WriteLine("Cannot Access Local Machine Hive for " & "Software\Microsoft\Windows\CurrentVersion\Installer\Folders" & vbCrLf & ex.Message)
@@ -368,6 +376,7 @@ Partial Public Class Form1
                     ' "C:\Windows\Installer\{X}\".
                     rk.DeleteValue(sWindir & "\Installer\" & "{" & sOneGUID & "}" & "\", False)
                 Next
+                rk.Close()
             End If
         Catch ex As Exception
             swLog.WriteLine("Cannot Access Local Machine Hive for " & "Software\Microsoft\Windows\CurrentVersion\Installer\Folders" & vbCrLf & ex.Message)
@@ -382,6 +391,7 @@ Partial Public Class Form1
         rk = Registry.LocalMachine.OpenSubKey(sInstSubKey, True)
         If Not rk Is Nothing Then
             aSubKeys = rk.GetSubKeyNames
+            rk.Close()
             For Each sSubKey In aSubKeys
                 rk = Registry.LocalMachine.OpenSubKey(sInstSubKey & "\" & sSubKey, True)
                 If Not rk Is Nothing Then
@@ -410,6 +420,7 @@ Partial Public Class Form1
                             End Try
                         End If
                     Next
+                    rk.Close()
                 End If
             Next
         End If
@@ -422,36 +433,44 @@ Partial Public Class Form1
         'HKEY_CLASSES_ROOT\Installer\Products\1D679BFDE706D804FB585BFCC19990B0
         'HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Installer\UserData\S-1-5-18\Products\1D679BFDE706D804FB585BFCC19990B0
         sInstSubKey = "SOFTWARE\Microsoft\Windows\CurrentVersion\Installer\UserData\S-1-5-18\Products"
-        ' Any failure in the product scan ends it here without a log line.
+        ' A failure on one product is logged, and the scan goes on to the next.
         Try
             rk = Registry.LocalMachine.OpenSubKey(sInstSubKey, True)
             If Not rk Is Nothing Then
                 aSubKeys = rk.GetSubKeyNames
+                rk.Close()
                 For Each sSubKey In aSubKeys
-                    rk = Registry.LocalMachine.OpenSubKey(sInstSubKey & "\" & sSubKey & "\" & "InstallProperties", True)
-                    If Not rk Is Nothing Then
-                        sValue = rk.GetValue("DisplayName")
-                        '' Only ACT! has the DisplayName ACT! Releases.
-                        If UCase(sValue).StartsWith("ACT!") Or UCase(sValue).StartsWith("SAGE ACT!") Then
-                            ' The product key is reopened to confirm it exists before the whole
-                            ' tree is deleted.
-                            rk = Registry.LocalMachine.OpenSubKey(sInstSubKey & "\" & sSubKey, True)
-                            If Not rk Is Nothing Then
-                                Try
-                                    Registry.LocalMachine.DeleteSubKeyTree(sInstSubKey & "\" & sSubKey)
-                                    swLog.WriteLine("Deleting Products Registry Key " & sInstSubKey & "\" & sSubKey)
-                                Catch ex As Exception
-                                    swLog.WriteLine("Couldn't delete Products Registry Key " & sInstSubKey & "\" & sSubKey)
-                                End Try
+                    Try
+                        rk = Registry.LocalMachine.OpenSubKey(sInstSubKey & "\" & sSubKey & "\" & "InstallProperties", True)
+                        If Not rk Is Nothing Then
+                            sValue = rk.GetValue("DisplayName")
+                            rk.Close()
+                            '' Only ACT! has the DisplayName ACT! Releases.
+                            If UCase(sValue).StartsWith("ACT!") Or UCase(sValue).StartsWith("SAGE ACT!") Then
+                                ' The product key is reopened to confirm it exists before the whole
+                                ' tree is deleted.
+                                rk = Registry.LocalMachine.OpenSubKey(sInstSubKey & "\" & sSubKey, True)
+                                If Not rk Is Nothing Then
+                                    rk.Close()
+                                    Try
+                                        Registry.LocalMachine.DeleteSubKeyTree(sInstSubKey & "\" & sSubKey)
+                                        swLog.WriteLine("Deleting Products Registry Key " & sInstSubKey & "\" & sSubKey)
+                                    Catch ex As Exception
+                                        swLog.WriteLine("Couldn't delete Products Registry Key " & sInstSubKey & "\" & sSubKey)
+                                    End Try
+                                End If
+                                ' This runs for every matching product, whether or not the key
+                                ' deletion above succeeded.
+                                CleanUpgradeCodes(sSubKey)
                             End If
-                            ' This runs for every matching product, whether or not the key
-                            ' deletion above succeeded.
-                            CleanUpgradeCodes(sSubKey)
                         End If
-                    End If
+                    Catch ex As Exception
+                        swLog.WriteLine("Error accessing Registry for " & sInstSubKey & "\" & sSubKey & " " & ex.Message)
+                    End Try
                 Next
             End If
         Catch ex As Exception
+            swLog.WriteLine("Cannot Access Local Machine Hive for " & sInstSubKey & vbCrLf & ex.Message)
         End Try
         Windows.Forms.Cursor.Current = Cursors.Default
         swLog.WriteLine("")
@@ -510,6 +529,7 @@ Partial Public Class Form1
                         End If
                     Next
                 Next
+                rk.Close()
             End If
         Catch ex As Exception
             swLog.WriteLine("Cannot Access Local Machine Hive for " & "Software\Microsoft\Windows\CurrentVersion\Installer\Folders" & vbCrLf & ex.Message)
@@ -523,6 +543,7 @@ Partial Public Class Form1
         rk = Registry.LocalMachine.OpenSubKey(sInstSubKey, True)
         If Not rk Is Nothing Then
             aSubKeys = rk.GetSubKeyNames
+            rk.Close()
             For Each sSubKey In aSubKeys
                 rk = Registry.LocalMachine.OpenSubKey(sInstSubKey & "\" & sSubKey, True)
                 If Not rk Is Nothing Then
@@ -548,6 +569,7 @@ Partial Public Class Form1
                             End Try
                         End If
                     Next
+                    rk.Close()
                 End If
             Next
         End If

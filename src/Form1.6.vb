@@ -30,9 +30,11 @@ Partial Public Class Form1
             'remove HKLM\Software\ACT 
             oReg = Registry.LocalMachine.OpenSubKey(sReg, True)
             If Not (oReg Is Nothing) Then
+                oReg.Close()
                 For Each sKey In aKeys
                     oReg = Registry.LocalMachine.OpenSubKey(sReg & "\" & sKey, True)
                     If Not (oReg Is Nothing) Then
+                        oReg.Close()
                         Try
                             ' DeleteSubKeyTree removes the key with all its subkeys and values. A
                             ' failure on one key is logged and the loop moves on to the next.
@@ -56,6 +58,7 @@ Partial Public Class Form1
         Try
             oReg = Registry.LocalMachine.OpenSubKey(sReg, True)
             If Not (oReg Is Nothing) Then
+                oReg.Close()
                 Registry.LocalMachine.DeleteSubKeyTree(sReg)
                 swLog.WriteLine("Deleting Local Machine Registry key " & sReg)
             End If
@@ -127,6 +130,7 @@ Partial Public Class Form1
                 oReg.Close()
             End If
         Catch ex As Exception
+            swLog.WriteLine("Error deleting Registry for  " & sReg & " " & ex.Message)
         End Try
 
         'this is trick to remove assemblies that does not give path in the first key
@@ -137,6 +141,7 @@ Partial Public Class Form1
                 ' Global holds its entries as values, not subkeys, so value names are searched
                 ' here.
                 aReg = oReg.GetValueNames
+                oReg.Close()
 
                 ' aReg is a copy of the names taken before the loop, so deleting values while
                 ' iterating does not disturb it.
@@ -149,6 +154,7 @@ Partial Public Class Form1
                                 ' error, so a value matched again by a later prefix does no harm.
                                 oReg.DeleteValue(sValue, False)
                                 swLog.WriteLine("Removed " & sValue & " Global Registry Key")
+                                oReg.Close()
                             End If
                         End If
                     Next
@@ -170,6 +176,7 @@ Partial Public Class Form1
         Dim sReg As String
         Dim sValue As String
         Dim sName As String
+        Dim aReg() As String
 
         CleanACT_Assemblies("Installer\Assemblies")
 
@@ -178,7 +185,9 @@ Partial Public Class Form1
         Try
             oReg = Registry.ClassesRoot.OpenSubKey(sReg, True)
             If Not (oReg Is Nothing) Then
-                For Each sValue In oReg.GetSubKeyNames
+                aReg = oReg.GetSubKeyNames
+                oReg.Close()
+                For Each sValue In aReg
                     Try
                         oReg = Registry.ClassesRoot.OpenSubKey(sReg & "\" & sValue, True)
                         sName = UCase(CStr(oReg.GetValue("ProductName", "")))
@@ -224,15 +233,18 @@ Partial Public Class Form1
         oReg = Registry.CurrentUser.OpenSubKey(sReg, True)
         If Not (oReg Is Nothing) Then
             aReg = oReg.GetSubKeyNames
+            oReg.Close()
             For Each sValue In aReg
                 If Not (sValue = "") Then
                     oReg = Registry.CurrentUser.OpenSubKey(sReg & "\" & sValue, True)
                     If Not (oReg Is Nothing) Then
+                        oReg.Close()
                         For Each sSearch In aKeys
                             ' Extensions match by prefix and ignore case.
                             If UCase(sValue).StartsWith(UCase(sSearch)) Then
                                 oReg = Registry.CurrentUser.OpenSubKey(sReg & "\" & sValue, True)
                                 If Not (oReg Is Nothing) Then
+                                    oReg.Close()
                                     Try
                                         Registry.CurrentUser.DeleteSubKeyTree(sReg & "\" & sValue)
                                         swLog.WriteLine("Deleting Current User Registry key " & sReg & "\" & sValue)
@@ -252,9 +264,11 @@ Partial Public Class Form1
         oReg = Registry.CurrentUser.OpenSubKey(sReg, True)
         If Not (oReg Is Nothing) Then
             aReg = oReg.GetSubKeyNames
+            oReg.Close()
             For Each sValue In aReg
                 oReg = Registry.CurrentUser.OpenSubKey(sReg & "\" & sValue, True)
                 If Not (oReg Is Nothing) Then
+                    oReg.Close()
                     For Each sName In aNames
                         ' The "ACT!" entry of aNames is honoured only when bDelACT6 is set. The
                         ' comparison is exact and case-sensitive.
@@ -264,6 +278,7 @@ Partial Public Class Form1
                         If UCase(sValue).IndexOf(UCase(sName)) >= 0 Then
                             oReg = Registry.CurrentUser.OpenSubKey(sReg & "\" & sValue, True)
                             If Not (oReg Is Nothing) Then
+                                oReg.Close()
                                 Try
                                     Registry.CurrentUser.DeleteSubKeyTree(sReg & "\" & sValue)
                                     swLog.WriteLine("Deleting Current User Registry key " & sReg & "\" & sValue)
@@ -282,6 +297,7 @@ Partial Public Class Form1
         sRoot = "Software\ACT"
         oReg = Registry.CurrentUser.OpenSubKey(sRoot, True)
         If Not (oReg Is Nothing) Then
+            oReg.Close()
             'remove Whole Registry Key
             Try
                 Registry.CurrentUser.DeleteSubKeyTree(sRoot)
@@ -293,6 +309,7 @@ Partial Public Class Form1
         sRoot = "Software\Symantec\ACT!"
         oReg = Registry.CurrentUser.OpenSubKey(sRoot, True)
         If Not (oReg Is Nothing) Then
+            oReg.Close()
             'remove Whole Registry Key
             Try
                 Registry.CurrentUser.DeleteSubKeyTree(sRoot)
@@ -305,6 +322,7 @@ Partial Public Class Form1
         sRoot = "Software\Symantec\ACT!"
         oReg = Registry.CurrentUser.OpenSubKey(sRoot, True)
         If Not (oReg Is Nothing) Then
+            oReg.Close()
             'remove Whole Registry Key
             Try
                 Registry.CurrentUser.DeleteSubKeyTree(sRoot)

@@ -54,20 +54,21 @@ Public Module Machine
 
     ''' <summary>
     ''' A fresh installed copy, version 10.0 with the given product, and the disclaimer accepted
-    ''' before, so that the start shows the readme.
+    ''' before, so that the start shows the readme. A GUID of Nothing leaves the value out.
     ''' </summary>
-    Public Sub SeedInstall(Optional sProductID As String = "ACT!Premium", Optional sGUID As String = "{6BB3E846-A884-44A9-93C3-10120F998D99}")
+    Public Sub SeedInstall(Optional sProductID As String = "ACT!Premium", Optional sGUID As String = "{6BB3E846-A884-44A9-93C3-10120F998D99}",
+                           Optional sPath As String = Nothing)
         Registry.LocalMachine.DeleteSubKeyTree("Software\Wow6432Node\ACT", False)
         Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\Symantec", False)
         Registry.CurrentUser.DeleteSubKeyTree("Software\Act", False)
         Dim oKey As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Wow6432Node\ACT\Install")
         oKey.SetValue("Type", "Workgroup")
-        oKey.SetValue("InstallPath", InstallPath)
+        oKey.SetValue("InstallPath", If(sPath, InstallPath))
         oKey.SetValue("ProductID", sProductID)
-        oKey.SetValue("ProdGUID", sGUID)
+        If sGUID IsNot Nothing Then oKey.SetValue("ProdGUID", sGUID)
         Registry.LocalMachine.CreateSubKey("Software\Wow6432Node\ACT\Act7Updater").SetValue("LastAppliedUpdateVersion", "10.0.0.213")
         Registry.CurrentUser.CreateSubKey("Software\Act\ACT!Uninstaller").SetValue("ShowDisclaimer", "False")
-        Directory.CreateDirectory(InstallPath)
+        Directory.CreateDirectory(If(sPath, InstallPath))
     End Sub
 
     ''' <summary>Starts the program's main window, as the program does.</summary>

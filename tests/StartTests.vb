@@ -27,6 +27,18 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub Start_TakesAnInstallWithoutAProductGUID()
+        SeedInstall(sGUID:=Nothing)
+        Using oDialogs As New DialogAnswerer
+            Dim oForm As Form1 = StartForm1()
+
+            Assert.Contains("ACT! product GUID is " & vbLf, ReadLog(oForm))
+            Assert.True(oForm.bPolicy)
+            oForm.btnClose.PerformClick()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Start_WarnsOfAWebProductAndGoesOn()
         SeedInstall("ACT!Premium(Web)")
         Using oDialogs As New DialogAnswerer
@@ -51,6 +63,8 @@ Public Class StartTests
 
                 Assert.True(File.Exists(InstallPath & "de-DE\Act.resources.dll"))
                 Assert.Contains("Language is de-DE", ReadLog(oForm))
+                ' The version is read alike in every culture.
+                Assert.Equal(10.0, oForm.sVersionNumeric)
                 oForm.btnClose.PerformClick()
             End Using
         Finally

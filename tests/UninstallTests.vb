@@ -6,6 +6,8 @@
 Public Class UninstallRun
     Implements IDisposable
 
+    ''' <summary>The install path in upper case, as some machines have it.</summary>
+    Public Shared ReadOnly InstallPath As String = Drive & "\Program Files\ACT\ACT FOR WINDOWS\"
     Public ReadOnly Form As Form1
     Public ReadOnly Dialogs As New DialogAnswerer
     Public ReadOnly Log As String
@@ -19,7 +21,7 @@ Public Class UninstallRun
 
     Public Sub New()
         ' A product GUID other than the two that turn the policy steps off.
-        SeedInstall(sGUID:=OtherGUID)
+        SeedInstall(sGUID:=OtherGUID, sPath:=InstallPath)
         SeedRegistry()
         For Each sFile As String In {"ActEmail.exe", "Act.Framework.Interop.dll", "AdErrorhandling.dll", "Act.UI.dll"}
             MakeFile(InstallPath & sFile)
@@ -107,6 +109,8 @@ Public Class UninstallRun
             MakeFile(sFile)
         Next
         If Directory.Exists(Home & "/ACT/ACT for Windows/Preferences") Then Directory.Delete(Home & "/ACT/ACT for Windows/Preferences", True)
+        ' A backup left by an earlier uninstall.
+        MakeFile(Home & "\ACT\ACT for Windows\Preferences\Earlier.xml")
         File.Delete(Home & "/UninstallerBatch.bat")
     End Sub
 
@@ -119,6 +123,7 @@ Public Class UninstallTests
     Implements IClassFixture(Of UninstallRun)
 
     Private ReadOnly oRun As UninstallRun
+    Private Shared ReadOnly InstallPath As String = UninstallRun.InstallPath
 
     Public Sub New(oRun As UninstallRun)
         Me.oRun = oRun
