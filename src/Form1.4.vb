@@ -122,7 +122,7 @@ Partial Public Class Form1
 					' This backup must run before the folder is deleted below, because the source
 					' lies inside it. If the move fails, only the error is logged and the delete
 					' still goes ahead.
-					' Unlike Directory.Move, this makes missing parent folders and merges into an old backup.
+					' This makes missing parent folders and merges into a backup left by an earlier run.
 					My.Computer.FileSystem.MoveDirectory(sFolderPreferences, sFolderPersonal, True)
 					swLog.WriteLine("")
 					swLog.WriteLine("Backing up " & sFolderPreferences & " to " & sFolderPersonal)
