@@ -84,7 +84,7 @@ Partial Public Class Form1
         End If
     End Sub
     Private Sub ValidateProduct()
-        Dim hindKey As RegistryKey
+        Dim oKey As RegistryKey
         Dim sKeyValue As String
         Dim sProductID As String = String.Empty
         Dim sKeyPath As String
@@ -99,11 +99,11 @@ Partial Public Class Form1
         Try
             ' The key is opened for writing, which needs administrator rights. A failure is only
             ' logged and sProductID stays empty.
-            hindKey = Registry.LocalMachine.OpenSubKey(sKeyPath, True)
-            If hindKey IsNot Nothing Then
+            oKey = Registry.LocalMachine.OpenSubKey(sKeyPath, True)
+            If oKey IsNot Nothing Then
                 sKeyValue = "ProductID"
-                sProductID = hindKey.GetValue(sKeyValue)
-                hindKey.Close()
+                sProductID = oKey.GetValue(sKeyValue)
+                oKey.Close()
             End If
         Catch ex As Exception
             swLog.WriteLine("Issue accessing Registry for ProductID " & ex.Message)
@@ -122,7 +122,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub GetVersionNumber()
-        Dim hindKey As RegistryKey
+        Dim oKey As RegistryKey
         Dim sKeyPath As String
         Dim sKeyValue As String
         If sArchitecture = "64-bit" Then
@@ -132,11 +132,11 @@ Partial Public Class Form1
         End If
         Dim iVersionPointPosition As Integer
         Try
-            hindKey = Registry.LocalMachine.OpenSubKey(sKeyPath, True)
-            If hindKey IsNot Nothing Then
+            oKey = Registry.LocalMachine.OpenSubKey(sKeyPath, True)
+            If oKey IsNot Nothing Then
                 sKeyValue = "LastAppliedUpdateVersion"
-                sVersion = hindKey.GetValue(sKeyValue)
-                hindKey.Close()
+                sVersion = oKey.GetValue(sKeyValue)
+                oKey.Close()
                 swLog.WriteLine("Installed version is " & sVersion)
             End If
         Catch ex As Exception
@@ -155,7 +155,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub CheckProductGUID()
-        Dim hindKey As RegistryKey
+        Dim oKey As RegistryKey
         Dim sKeyValue As String
         Dim sProductGUID As String = String.Empty
         Dim sKeyPath As String
@@ -165,11 +165,11 @@ Partial Public Class Form1
             sKeyPath = "Software\ACT\Install"
         End If
         Try
-            hindKey = Registry.LocalMachine.OpenSubKey(sKeyPath, True)
-            If hindKey IsNot Nothing Then
+            oKey = Registry.LocalMachine.OpenSubKey(sKeyPath, True)
+            If oKey IsNot Nothing Then
                 sKeyValue = "ProdGUID"
-                sProductGUID = hindKey.GetValue(sKeyValue, String.Empty)
-                hindKey.Close()
+                sProductGUID = oKey.GetValue(sKeyValue, String.Empty)
+                oKey.Close()
             End If
         Catch ex As Exception
             swLog.WriteLine("Issue accessing Registry for ProdGUID " & ex.Message)
@@ -270,7 +270,7 @@ Partial Public Class Form1
         bAct6Exists = False
         bFromMenu = False
 
-        ManagementObject()
+        GetOSInfo()
 
         If Utilities.Env.Is64BitOperatingSystem = True Then
             sArchitecture = "64-bit"
@@ -282,7 +282,7 @@ Partial Public Class Form1
             sProgramFiles &= " (x86)"
         End If
 
-        Dim hindKey As RegistryKey
+        Dim oKey As RegistryKey
         Dim sKeyValue As String
         Dim sKeyPath As String
 
@@ -294,27 +294,27 @@ Partial Public Class Form1
 
 
         Try
-            hindKey = Registry.LocalMachine.OpenSubKey(sKeyPath)
-            If hindKey IsNot Nothing Then
+            oKey = Registry.LocalMachine.OpenSubKey(sKeyPath)
+            If oKey IsNot Nothing Then
                 sKeyValue = "Type"
-                sInstallType = hindKey.GetValue(sKeyValue).ToString()
+                sInstallType = oKey.GetValue(sKeyValue).ToString()
                 ' The comparison ignores case, and a "Workgroup" install is treated as "Premium"
                 ' for the rest of the run.
                 If UCase(sInstallType).CompareTo(UCase("Workgroup")) = 0 Then
                     sInstallType = "Premium"
                 End If
-                hindKey.Close()
+                oKey.Close()
             End If
         Catch ex As Exception
             swLog.WriteLine("Cannot Access ClassesRoot Hive for Software\ACT\Install" & vbCrLf & ex.Message)
         End Try
 
         Try
-            hindKey = Registry.LocalMachine.OpenSubKey(sKeyPath)
-            If hindKey IsNot Nothing Then
+            oKey = Registry.LocalMachine.OpenSubKey(sKeyPath)
+            If oKey IsNot Nothing Then
                 sKeyValue = "InstallPath"
-                sInstallPath = hindKey.GetValue(sKeyValue).ToString()
-                hindKey.Close()
+                sInstallPath = oKey.GetValue(sKeyValue).ToString()
+                oKey.Close()
             End If
         Catch ex As Exception
             swLog.WriteLine("Cannot Access ClassesRoot Hive for Software\ACT\Install" & vbCrLf & ex.Message)
@@ -322,10 +322,10 @@ Partial Public Class Form1
 
         'look for ACT6
         Try
-            hindKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Symantec\ACT!\6.0")
-            If Not hindKey Is Nothing Then
+            oKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Symantec\ACT!\6.0")
+            If Not oKey Is Nothing Then
                 bAct6Exists = True
-                hindKey.Close()
+                oKey.Close()
                 swLog.WriteLine("ACT6 found.")
             Else
                 swLog.WriteLine("bAct6Exists is " & bAct6Exists.ToString)
@@ -339,7 +339,7 @@ Partial Public Class Form1
         Cursor.Current = Cursors.Default
     End Sub
 
-    Public Sub ManagementObject()
+    Public Sub GetOSInfo()
         Dim objOS As ManagementObjectSearcher = New ManagementObjectSearcher("Select * from Win32_OperatingSystem")
         Dim objPhysicalDisk As ManagementObjectSearcher
         Dim colOSItems As ManagementObjectCollection
@@ -543,8 +543,8 @@ Partial Public Class Form1
     End Sub
 
     Public Sub WriteBatchFile()
-        Dim bFileName As String = sPersonalFolder & "\UninstallerBatch.bat"
-        Dim sw As New StreamWriter(bFileName)
+        Dim sBatchFile As String = sPersonalFolder & "\UninstallerBatch.bat"
+        Dim sw As New StreamWriter(sBatchFile)
         sw.WriteLine("REM This is the uninstaller for locked files")
         sw.WriteLine("REM -------------------")
         ' Each cd moves up one folder from the working directory the batch file starts in.
@@ -560,27 +560,27 @@ Partial Public Class Form1
         End If
         sw.WriteLine("rmdir /s /q """ + sInstallPath & "\Plugins""")
         ' The batch file deletes itself as its last step, so nothing is left after the reboot.
-        sw.WriteLine("del """ & bFileName & """")
+        sw.WriteLine("del """ & sBatchFile & """")
         sw.Flush()
         sw.Close()
-        Dim iLength As Integer = bFileName.Length
+        Dim iLength As Integer = sBatchFile.Length
         ' PadLeft to length+1 adds exactly one leading quote and PadRight to length+2 one trailing
         ' quote. A 20-character path becomes 22 characters. The quotes keep a path with spaces as
         ' one command in the RunOnce value.
-        bFileName = bFileName.PadLeft(iLength + 1, CChar(""""))
-        bFileName = bFileName.PadRight(iLength + 2, CChar(""""))
+        sBatchFile = sBatchFile.PadLeft(iLength + 1, CChar(""""))
+        sBatchFile = sBatchFile.PadRight(iLength + 2, CChar(""""))
         Dim sValueName As String
         ' A RunOnce value under HKLM runs once at the next logon and is then removed by Windows,
         ' so the locked Plugins files are deleted after the reboot.
         Dim sKeyPath As String = "Software\Microsoft\Windows\CurrentVersion\RunOnce"
-        Dim hindKey As RegistryKey
+        Dim oKey As RegistryKey
         Try
-            hindKey = Registry.LocalMachine.OpenSubKey(sKeyPath, True)
-            If hindKey IsNot Nothing Then
+            oKey = Registry.LocalMachine.OpenSubKey(sKeyPath, True)
+            If oKey IsNot Nothing Then
                 sValueName = "Uninstaller"
-                hindKey.SetValue(sValueName, bFileName)
+                oKey.SetValue(sValueName, sBatchFile)
             End If
-            hindKey.Close()
+            oKey.Close()
         Catch ex As Exception
             swLog.WriteLine("Cannot Access Local Machine Hive for " & sKeyPath & vbCrLf & ex.Message)
         End Try

@@ -183,11 +183,11 @@ Partial Public Class Form1
             sInstallPathInstallFolder = sInstallPath
         End If
 
-        Dim sExecuterFolder As String
+        Dim sCommonAppData As String
 
-        sExecuterFolder = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData)
+        sCommonAppData = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData)
 
-        swLog.WriteLine("Common AppData folder is " + sExecuterFolder)
+        swLog.WriteLine("Common AppData folder is " + sCommonAppData)
         Dim sFilesWithPath As String
         Dim sFilesToDelete As String
         Dim sWalk As String
@@ -198,13 +198,13 @@ Partial Public Class Form1
 
         For Each sWalk In sFiles
             sFilesToDelete = sWalk
-            sFilesWithPath = Path.Combine(sExecuterFolder, sFilesToDelete)
+            sFilesWithPath = Path.Combine(sCommonAppData, sFilesToDelete)
             If File.Exists(sFilesWithPath) Then
                 Try
                     File.Delete(sFilesWithPath)
-                    swLog.WriteLine("Deleting file " + sExecuterFolder + "\" + sFilesToDelete)
+                    swLog.WriteLine("Deleting file " + sCommonAppData + "\" + sFilesToDelete)
                 Catch ex As Exception
-                    swLog.WriteLine("Error deleting " + sExecuterFolder + "\" + sFilesToDelete + " " + ex.Message)
+                    swLog.WriteLine("Error deleting " + sCommonAppData + "\" + sFilesToDelete + " " + ex.Message)
                 End Try
             End If
         Next
@@ -219,7 +219,7 @@ Partial Public Class Form1
                 ' A leading backslash would make the second part rooted, and Path.Combine would
                 ' then return it alone instead of placing it under Common AppData; TrimStart keeps
                 ' it relative.
-                sFoldersNeedDelete = Path.Combine(sExecuterFolder, sFolders.TrimStart("\"c))
+                sFoldersNeedDelete = Path.Combine(sCommonAppData, sFolders.TrimStart("\"c))
                 If (Directory.Exists(sFoldersNeedDelete)) Then
                     Try
                         Directory.Delete(sFoldersNeedDelete, True)
@@ -232,13 +232,13 @@ Partial Public Class Form1
             Next
         Else  'This is a SAC install.
             'we need to iterate and not delete the Mobility folder
-            For Each sFolders In Directory.GetDirectories(Path.Combine(sExecuterFolder, "ACT"))
+            For Each sFolders In Directory.GetDirectories(Path.Combine(sCommonAppData, "ACT"))
                 ' Case-sensitive and matched against the full path, so any subfolder whose path
                 ' contains "Mobility" is kept.
                 If (Not sFolders.Contains("Mobility")) Then
                     ' GetDirectories already returns full paths, so Path.Combine returns sFolders
                     ' unchanged here.
-                    sFoldersNeedDelete = Path.Combine(sExecuterFolder, sFolders)
+                    sFoldersNeedDelete = Path.Combine(sCommonAppData, sFolders)
                     If (Directory.Exists(sFoldersNeedDelete)) Then
                         Try
                             Directory.Delete(sFoldersNeedDelete, True)
@@ -282,10 +282,10 @@ Partial Public Class Form1
         Next
 
         'remove files in Windows Installer
-        Dim sFolderDelete As String = Me.sWindir + "\Installer"
+        Dim sInstallerFolder As String = Me.sWindir + "\Installer"
         ' Same GUID list, matched against folders under Windows\Installer.
         For Each sOneGUID In Me.aGUIDs
-            sFolders = sFolderDelete + "\{" + sOneGUID + "}"
+            sFolders = sInstallerFolder + "\{" + sOneGUID + "}"
             If (Directory.Exists(sFolders)) Then
                 Try
                     Directory.Delete(sFolders, True)
@@ -412,8 +412,8 @@ Partial Public Class Form1
     Private Sub DeletePolicyFiles()
         Dim sCurrentDirectory As String
         Dim sWindir As String = Me.sWindir
-        Dim sFilesWithPath As String
-        Dim sGACsOnly As String
+        Dim sGACFolder As String
+        Dim sOneGAC As String
         Dim ex As Exception
 
         sCurrentDirectory = Directory.GetCurrentDirectory()
@@ -428,18 +428,18 @@ Partial Public Class Form1
                                                   "policy.10.2.Act", "policy.10.2.Infragistics.Act", "policy.10.3.Act", "policy.10.3.Infragistics.Act"}
 
         If (Me.bPolicy) Then
-            For Each sGACsOnly In sGACs
-                sFilesWithPath = sWindir + "\Assembly\" + sGACsOnly
+            For Each sOneGAC In sGACs
+                sGACFolder = sWindir + "\Assembly\" + sOneGAC
 
                 Try
-                    Directory.SetCurrentDirectory(sFilesWithPath)
+                    Directory.SetCurrentDirectory(sGACFolder)
                 Catch ex
                     ' Exit For, not Continue For: if one GAC folder cannot be entered, the
                     ' remaining GAC folders are not scanned either.
                     Exit For
                 End Try
 
-                Dim sDirectorys() As String = Directory.GetDirectories(sFilesWithPath)
+                Dim sDirectorys() As String = Directory.GetDirectories(sGACFolder)
                 Dim sOneDirectory As String
                 For Each sOneDirectory In sDirectorys
                     Dim sTemp As String
@@ -449,7 +449,7 @@ Partial Public Class Form1
                         ' Stripping the GAC path and trimming leaves the bare folder name, e.g.
                         ' "C:\Windows\Assembly\GAC_MSIL\policy.8.0.Act" becomes "policy.8.0.Act";
                         ' the UCase calls make the prefix test case-insensitive.
-                        sTemp = sOneDirectory.Replace((sFilesWithPath + Path.DirectorySeparatorChar), " ")
+                        sTemp = sOneDirectory.Replace((sGACFolder + Path.DirectorySeparatorChar), " ")
 
                         sTemp = sTemp.Trim
 
@@ -457,7 +457,7 @@ Partial Public Class Form1
 
                             Try
                                 System.IO.Directory.Delete(sOneDirectory, True)
-                                swLog.WriteLine("Deleted " + sOneDirectory + " in " + sGACsOnly + " GAC Folder")
+                                swLog.WriteLine("Deleted " + sOneDirectory + " in " + sOneGAC + " GAC Folder")
                             Catch ex
                                 swLog.WriteLine("Error deleting GAC " + sOneDirectory + " " + ex.Message)
 
@@ -477,7 +477,7 @@ Partial Public Class Form1
 
         Dim sDirectorys() As String
         Dim sCurrentDirectory As String
-        Dim sFilesWithPath As String
+        Dim sGACFolder As String
         Dim sOneDirectory As String
         Dim ex As Exception
 
@@ -495,15 +495,15 @@ Partial Public Class Form1
             ' Version 15 and above scan the .NET 4 GAC under Microsoft.NET\assembly; older
             ' versions scan Windows\Assembly.
             If (sVersionNumeric < 15) Then
-                sFilesWithPath = sWindir + "\Assembly\" + sOneGAC
+                sGACFolder = sWindir + "\Assembly\" + sOneGAC
             Else
-                sFilesWithPath = sWindir + "\Microsoft.NET\assembly\" + sOneGAC
+                sGACFolder = sWindir + "\Microsoft.NET\assembly\" + sOneGAC
 
             End If
 
-            If (Directory.Exists(sFilesWithPath)) Then
-                Directory.SetCurrentDirectory(sFilesWithPath)
-                sDirectorys = Directory.GetDirectories(sFilesWithPath)
+            If (Directory.Exists(sGACFolder)) Then
+                Directory.SetCurrentDirectory(sGACFolder)
+                sDirectorys = Directory.GetDirectories(sGACFolder)
 
                 For Each sOneDirectory In sDirectorys
                     For Each sWalk In sActNames

@@ -11,21 +11,21 @@ Partial Public Class Form1
     ''' Removes the Office add-in registration keys for Excel, Word and Outlook from one hive. Each
     ''' key has its own handlers, so one failure does not stop the rest.
     ''' </summary>
-    Public Sub CleanAddIns(ByVal sClass As Object)
+    Public Sub CleanAddIns(ByVal oHive As Object)
         '' Office Addins
         ''eg. HKLM_CU\Software\Microsoft\Excel\Addins\ACT7.OfficeAddIn
         Dim sRoot As String
 
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        ' sClass is an Object so it can arrive as a hive name and be swapped for the matching root
+        ' oHive is an Object so it can arrive as a hive name and be swapped for the matching root
         ' key. Every call on it below is then bound at run time. Callers pass "LocalMachine",
         ' "Users" or "CurrentUser".
-        If sClass = "LocalMachine" Then
-            sClass = Registry.LocalMachine
-        ElseIf sClass = "Users" Then
-            sClass = Registry.Users
-        ElseIf sClass = "CurrentUser" Then
-            sClass = Registry.CurrentUser
+        If oHive = "LocalMachine" Then
+            oHive = Registry.LocalMachine
+        ElseIf oHive = "Users" Then
+            oHive = Registry.Users
+        ElseIf oHive = "CurrentUser" Then
+            oHive = Registry.CurrentUser
         End If
 
 
@@ -36,71 +36,71 @@ Partial Public Class Form1
         Try
             ' Opening with write access serves as the existence test. If access is refused, the
             ' outer handler logs it and moves on to the next key.
-            rk = sClass.OpenSubKey(sRoot, True)
+            rk = oHive.OpenSubKey(sRoot, True)
             If Not rk Is Nothing Then
                 rk.Close()
                 Try
                     ' The key is deleted through the hive root, so all of its subkeys go with it.
-                    sClass.DeleteSubKeyTree(sRoot)
-                    swLog.WriteLine("Deleting " & sClass.ToString & " Registry key " & sRoot)
+                    oHive.DeleteSubKeyTree(sRoot)
+                    swLog.WriteLine("Deleting " & oHive.ToString & " Registry key " & sRoot)
                 Catch ex As Exception
                     swLog.WriteLine("Error deleting Registry for " & sRoot & " " & ex.Message)
                 End Try
             End If
         Catch ex As Exception
-            swLog.WriteLine("Cannot Access " & sClass.ToString & " Hive for " & sRoot & vbCrLf & ex.Message)
+            swLog.WriteLine("Cannot Access " & oHive.ToString & " Hive for " & sRoot & vbCrLf & ex.Message)
         End Try
 
         sRoot = "Software\Microsoft\Office\Word\Addins\ACT7.OfficeAddIn"
 
         Try
-            rk = sClass.OpenSubKey(sRoot, True)
+            rk = oHive.OpenSubKey(sRoot, True)
             If Not rk Is Nothing Then
                 rk.Close()
                 Try
-                    sClass.DeleteSubKeyTree(sRoot)
-                    swLog.WriteLine("Deleting " & sClass.ToString & " Registry key " & sRoot)
+                    oHive.DeleteSubKeyTree(sRoot)
+                    swLog.WriteLine("Deleting " & oHive.ToString & " Registry key " & sRoot)
                 Catch ex As Exception
                     swLog.WriteLine("Error deleting Registry for  " & sRoot & " " & ex.Message)
                 End Try
             End If
         Catch ex As Exception
-            swLog.WriteLine("Cannot Access " & sClass.ToString & " Hive for Software\Microsoft\Office\Word\Addins\ACT7.OfficeAddIn" & vbCrLf & ex.Message)
+            swLog.WriteLine("Cannot Access " & oHive.ToString & " Hive for Software\Microsoft\Office\Word\Addins\ACT7.OfficeAddIn" & vbCrLf & ex.Message)
         End Try
 
 
         sRoot = "Software\Microsoft\Office\Word\Addins\ActOffice2007Addin.Connect"
 
         Try
-            rk = sClass.OpenSubKey(sRoot, True)
+            rk = oHive.OpenSubKey(sRoot, True)
             If Not rk Is Nothing Then
                 rk.Close()
                 Try
-                    sClass.DeleteSubKeyTree(sRoot)
-                    swLog.WriteLine("Deleting " & sClass.ToString & " Registry key " & sRoot)
+                    oHive.DeleteSubKeyTree(sRoot)
+                    swLog.WriteLine("Deleting " & oHive.ToString & " Registry key " & sRoot)
                 Catch ex As Exception
                     swLog.WriteLine("Error deleting Registry for  " & sRoot & " " & ex.Message)
                 End Try
             End If
         Catch ex As Exception
-            swLog.WriteLine("Cannot Access " & sClass.ToString & " Hive for Software\Microsoft\Office\Word\Addins\ACT7.OfficeAddIn" & vbCrLf & ex.Message)
+            swLog.WriteLine("Cannot Access " & oHive.ToString & " Hive for Software\Microsoft\Office\Word\Addins\ACT7.OfficeAddIn" & vbCrLf & ex.Message)
         End Try
 
         sRoot = "Software\Microsoft\Office\Outlook\Addins\ACTOutlookAddIn.Connect"
 
         Try
-            rk = sClass.OpenSubKey(sRoot, True)
+            rk = oHive.OpenSubKey(sRoot, True)
             If Not rk Is Nothing Then
                 rk.Close()
                 Try
-                    sClass.DeleteSubKeyTree(sRoot)
-                    swLog.WriteLine("Deleting " & sClass.ToString & " Registry key " & sRoot)
+                    oHive.DeleteSubKeyTree(sRoot)
+                    swLog.WriteLine("Deleting " & oHive.ToString & " Registry key " & sRoot)
                 Catch ex As Exception
                     swLog.WriteLine("Error deleting Registry for  " & sRoot & " " & ex.Message)
                 End Try
             End If
         Catch ex As Exception
-            swLog.WriteLine("Cannot Access " & sClass.ToString & " Hive for Software\Microsoft\Office\Word\Addins\ACT7.OfficeAddIn" & vbCrLf & ex.Message)
+            swLog.WriteLine("Cannot Access " & oHive.ToString & " Hive for Software\Microsoft\Office\Word\Addins\ACT7.OfficeAddIn" & vbCrLf & ex.Message)
         End Try
         Windows.Forms.Cursor.Current = Cursors.Default
         swLog.WriteLine("")
