@@ -34,10 +34,9 @@ Partial Public Class Form1
             Dim winPrincipal As WindowsPrincipal = New WindowsPrincipal(currentIdentity)
             ' IsInRole looks at the current token. Without elevation under UAC it reports False
             ' even for an administrator account.
-            Dim bAdmin As String = winPrincipal.IsInRole(WindowsBuiltInRole.Administrator)
-            ' The Boolean was stored as text, so it is compared with the string "True".
-            If bAdmin = "True" Then
-                bIsAdmin = "True"
+            Dim bAdmin As Boolean = winPrincipal.IsInRole(WindowsBuiltInRole.Administrator)
+            If bAdmin Then
+                bIsAdmin = True
                 swLog.WriteLine("User is an Administrator")
             Else
                 MsgBox(My.Resources.Resources.Admin_Warning & vbLf & My.Resources.Resources.Close, , My.Resources.Resources.Admin_Title)
@@ -69,10 +68,10 @@ Partial Public Class Form1
         Dim prog() As Process = Process.GetProcessesByName(sProcessName)
         If prog.Length > 0 Then
             swLog.WriteLine("ACT is open.")
-            Dim msgboxResult As String = MsgBox(My.Resources.Resources.Act_Open & vbLf & My.Resources.Resources.Close_OK, MsgBoxStyle.OkCancel, My.Resources.Resources.Act_Title)
-            ' A result of 2 is Cancel. Choosing OK runs the check again, so the loop only ends
+            Dim msgboxResult As MsgBoxResult = MsgBox(My.Resources.Resources.Act_Open & vbLf & My.Resources.Resources.Close_OK, MsgBoxStyle.OkCancel, My.Resources.Resources.Act_Title)
+            ' Choosing OK runs the check again, so the loop only ends
             ' when the program is closed or the user cancels.
-            If msgboxResult = 2 Then
+            If msgboxResult = MsgBoxResult.Cancel Then
                 ' End stops the whole process at once, so the lines after it never run.
                 swLog.WriteLine("Per user request, Act is open and uninstall is being canceled.")
                 End
@@ -205,9 +204,9 @@ Partial Public Class Form1
         Next
         If bMicrosoftOpen Then
             swLog.WriteLine("Found an open Microsoft process.")
-            Dim msgboxResult As String = MsgBox(My.Resources.Resources.Microsoft_Open, MsgBoxStyle.OkCancel, My.Resources.Resources.Microsoft_Title)
-            ' A result of 2 is Cancel. OK repeats the check until no listed program is running.
-            If msgboxResult = 2 Then
+            Dim msgboxResult As MsgBoxResult = MsgBox(My.Resources.Resources.Microsoft_Open, MsgBoxStyle.OkCancel, My.Resources.Resources.Microsoft_Title)
+            ' OK repeats the check until no listed program is running.
+            If msgboxResult = MsgBoxResult.Cancel Then
                 swLog.WriteLine("Per user request, a Microsoft process is open and uninstall is being cancelled.")
                 End
             Else
@@ -457,10 +456,10 @@ Partial Public Class Form1
         ' This checks the raw text box value, not sInstallPath. An empty box returns False and the
         ' path found in the registry is used unchecked.
         Dim bCheckSysPaths As Boolean = CheckSystemPaths(tbInstallPath.Text)
-        Dim msgboxResult As String
+        Dim msgboxResult As MsgBoxResult
         If bCheckSysPaths = True Then
             msgboxResult = MsgBox(My.Resources.Resources.ChosenPath & sInstallPath & My.Resources.Resources.OSDir & vbLf & vbLf & My.Resources.Resources.ChangeDir & My.Resources.Resources.Close_OK, MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical, My.Resources.Resources.SystemTitle)
-            If msgboxResult = 2 Then
+            If msgboxResult = MsgBoxResult.Cancel Then
                 End
             Else
                 sFormState = "False"
@@ -629,7 +628,7 @@ Partial Public Class Form1
         Dim oKey As RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Act\ACT!Uninstaller")
 
         If oKey IsNot Nothing Then
-            sKey = CType(oKey.GetValue("ShowDisclaimer".ToString), String)
+            sKey = CType(oKey.GetValue("ShowDisclaimer"), String)
             oKey.Close()
 
             If String.Compare(sKey, "False") = 0 Then

@@ -178,9 +178,9 @@ Partial Public Class Form1
     Public aNames() As String = {"Sage ACT! Pro", "Sage ACT! Premium (Web)", "Sage ACT! Premium", "Sage ACT! Pro 2013", "Sage ACT! Premium (Web) 2013", "Sage ACT! Premium 2013", "Sage ACT! Pro 2012", "Sage ACT! Premium (Web) 2012", "Sage ACT! Premium 2012", _
                     "Sage ACT! Pro 2011", "Sage ACT! Premium (Web) 2011", "Sage ACT! Premium 2011", "Sage ACT! Pro 2011", "ACT!", "ACT! 2010", "ACT! by Sage 2010", "ACT! by Sage Premium 2010", "ACT! 2009", "ACT! by Sage Premium 2009", "ACT! 2008", _
                     "ACT! 2007", "ACT! Premium 2007", "ACT! by Sage", "ACT! by Sage 2007", "ACT! by Sage Premium", "ACT! by Sage Premium for Workgroups", "ACT! by Sage Premium for Workgroups 2007", "ACT! by Sage 2006", "ACT! by Sage Premium for Workgroups 2006", "ACT! 2006", _
-                    "ACT! Premium 2006", "ACT! Premium", "ACT! " & CStr(Chr(174)) & " Professional", "ACT! " & CStr(Chr(174)) & " 7", "ACT! Professional for Workgroups", "ACT! Professional", _
-                    "ACT! " & CStr(Chr(174)) & " 2005 Premium", "ACT! " & CStr(Chr(174)) & " 2005", "ACT!2005 Premium", "ACT!2005", "ACT! 2005 Premium", "ACT! 2005", _
-                    "ACT! " & CStr(Chr(174)) & " Professional for Workgroups", "ACT! " & CStr(Chr(174)) & " Professional", _
+                    "ACT! Premium 2006", "ACT! Premium", "ACT! " & Chr(174) & " Professional", "ACT! " & Chr(174) & " 7", "ACT! Professional for Workgroups", "ACT! Professional", _
+                    "ACT! " & Chr(174) & " 2005 Premium", "ACT! " & Chr(174) & " 2005", "ACT!2005 Premium", "ACT!2005", "ACT! 2005 Premium", "ACT! 2005", _
+                    "ACT! " & Chr(174) & " Professional for Workgroups", "ACT! " & Chr(174) & " Professional", _
                     "ACT!Professional for Workgroups", "ACT!Professional", "ACT! for Win 7", "ACT! 7", "ACT! Scheduler", "ACT! Premium for Web", "ACT! Professional for Web", "ACT! 2011", "ACT! Mobile Live", "Sage ACT! Premium 2011", "Sage ACT! Pr0 2011", "Sage ACT! Outlook Sync", "Sage ACT! Integration", "Sage ACT! Scratchpad", "Sage ACT! Connect"}
 
     'Install Names
