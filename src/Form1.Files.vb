@@ -21,7 +21,7 @@ Partial Public Class Form1
         Dim sFile As String
         Dim ex As Exception
 
-        sNgen = Me.sWindir + "\\Microsoft.NET\\Framework\\v2.0.50727\\ngen.exe"
+        sNgen = Me.sWindir + "\Microsoft.NET\Framework\v2.0.50727\ngen.exe"
         If (IO.File.Exists(sNgen)) Then
             oProcess.StartInfo.FileName = sNgen
             For Each sFile In aNativeImages
@@ -51,7 +51,7 @@ Partial Public Class Form1
 
         sSystem = Environment.SystemDirectory
         If IO.File.Exists(Path.Combine(sSystem, "mfc100u.dll")) Then
-            sACTEmail = sInstallPath + "\\ActEmail.exe"
+            sACTEmail = sInstallPath + "\ActEmail.exe"
 
             If IO.File.Exists(sACTEmail) Then
                 Try
@@ -82,7 +82,7 @@ Partial Public Class Form1
         Dim ex As Exception
 
         'uninstall with regasm.exe *first*
-        sRegasm = Me.sWindir + "\\Microsoft.NET\\Framework\\v2.0.50727\\RegAsm.exe"
+        sRegasm = Me.sWindir + "\Microsoft.NET\Framework\v2.0.50727\RegAsm.exe"
         If (File.Exists(sRegasm)) Then
             oProcess.StartInfo.FileName = sRegasm
             For Each sFile In sFiles
@@ -115,13 +115,12 @@ Partial Public Class Form1
         Dim ex As Exception
 
         'uninstall with regsvr32.exe *first*
-        sRegSvr = Me.sSystem32 + "\\RegSvr32.exe"
+        sRegSvr = Me.sSystem32 + "\RegSvr32.exe"
         If (File.Exists(sRegSvr)) Then
             oProcess.StartInfo.FileName = sRegSvr
             For Each sFile In sFiles
                 Try
                     If (File.Exists(sInstallPath + "\" + sFile)) Then
-                        sCommand = "/u /s " + sFile
                         ' /u unregisters and /s suppresses regsvr32's result dialog, which would
                         ' otherwise hold WaitForExit until dismissed. The quotes keep a path with
                         ' spaces as one argument.
@@ -193,8 +192,7 @@ Partial Public Class Form1
         Dim sWalk As String
 
 
-        Dim aTempFiles() As String = New System.String() {"ActSchedulerItems", "ScheduledItems"}
-        sFiles = aTempFiles
+        sFiles = New System.String() {"ActSchedulerItems", "ScheduledItems"}
 
         For Each sWalk In sFiles
             sFilesToDelete = sWalk
@@ -411,7 +409,6 @@ Partial Public Class Form1
 
     Private Sub DeletePolicyFiles()
         Dim sCurrentDirectory As String
-        Dim sWindir As String = Me.sWindir
         Dim sGACFolder As String
         Dim sOneGAC As String
         Dim ex As Exception
