@@ -10,21 +10,6 @@ Imports BruteForceUninstaller.Act.Shared
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-#Region "Public Members"
-
-#End Region
-
-#Region "Private Members"
-
-#End Region
-#Region "Public Shared Members"
-
-#End Region
-
-#Region "Public Fields"
-
-#End Region
-
 #Region "Manual Uninstaller"
 
     Public Sub CheckForAdmin()

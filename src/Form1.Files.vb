@@ -5,15 +5,6 @@ Imports System.IO
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-
-
-#Region "Class Data Members"
-
-
-
-#End Region
-
-
     Public Sub UninstallNativeImages()
         Dim parameter As String
         Dim oProcess As New System.Diagnostics.Process()
